@@ -43,7 +43,7 @@ Public Class HostForm
             tabs.TabPages(tab.Name).Controls.Add(tab)
         Next
         Dim bar As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
-        bar.Controls.AddRange(New Control() {Button("Save", AddressOf SavePage), Button("Publish", AddressOf Publish), Button("Duplicate", AddressOf Duplicate), m_frame, m_info})
+        bar.Controls.AddRange(New Control() {NewButton("Save", AddressOf SavePage), NewButton("Publish", AddressOf Publish), NewButton("Duplicate", AddressOf Duplicate), m_frame, m_info})
         Controls.AddRange(New Control() {m_canvas, tabs, bar})
         Text = "LMRSS example host"
         Size = New Size(800, 500)
@@ -51,7 +51,7 @@ Public Class HostForm
         AddHandler Application.Idle, AddressOf ShowInfo
     End Sub
 
-    Private Function Button(ByVal text As String, ByVal click As EventHandler) As Button
+    Private Function NewButton(ByVal text As String, ByVal click As EventHandler) As Button
         Dim b As New Button With {.Text = text}
         AddHandler b.Click, click
         Return b
