@@ -48,8 +48,6 @@ Public Class OBJRSS
 
     Public Overrides Function Load(ByVal fio As KernFileIO.KernFileIO) As Boolean
 
-        Dim tempstr As String = ""
-
         Try
             fio.LoadStringW(m_RSSName)
 
@@ -189,11 +187,10 @@ Public Class OBJRSS
     Public Overrides Function ExportToDHTML(ByVal fio As KernFileIO.KernFileIO, ByVal userid As String, ByVal strBaseParam As String) As Boolean
 
         Dim tabstr As String() = LMSplitString(strBaseParam, ",")
-        Dim params As String = ""
 
         ' strBaseParam must hold at least ten comma-separated fields, or indexing fails. Fields
         ' after the tenth are dropped and ",1" is appended.
-        params = tabstr(0) & "," & tabstr(1) & "," & tabstr(2) & "," & tabstr(3) & "," & tabstr(4) & "," & tabstr(5) & "," & tabstr(6) & "," & tabstr(7) & "," & tabstr(8) & "," & tabstr(9) & ",1"
+        Dim params As String = tabstr(0) & "," & tabstr(1) & "," & tabstr(2) & "," & tabstr(3) & "," & tabstr(4) & "," & tabstr(5) & "," & tabstr(6) & "," & tabstr(7) & "," & tabstr(8) & "," & tabstr(9) & ",1"
 
         fio.WriteString("LMObjects[objindex++] = LMDiv(" & params & ");")
 
@@ -252,13 +249,11 @@ Public Class OBJRSS
     End Sub
 
     Public Overrides Function WantDefaultMouseEvents() As Boolean
-        Dim b As Boolean = False
-        Return b
+        Return False
     End Function
 
     Public Overrides Function WantDefaultControlBarActions() As Boolean
-        Dim b As Boolean = True
-        Return b
+        Return True
     End Function
 
     Public Overrides Sub GetAnchorFlags(ByRef bMove As Boolean, ByRef bForceProportional As Boolean, ByRef bLeft As Boolean, ByRef bTop As Boolean, ByRef bRight As Boolean, ByRef bBottom As Boolean)
