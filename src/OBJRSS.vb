@@ -139,7 +139,7 @@ Public Class OBJRSS
 
         picpath = m_kernel.FileToRelatifPathWeb(picpath)
 
-        If (strCSSFrame.Count <= 0) Then
+        If (strCSSFrame.Length = 0) Then
             ' With no frame, the background is put into the object's own rule by replacing every
             ' closing brace in strCSSObj.
             strCSSObj = strCSSObj.Replace("}", "background:url('" & picpath & "');background-repeat:no-repeat;}")
@@ -166,7 +166,7 @@ Public Class OBJRSS
 
         fio.WriteString("<a href=""" & xmlfilenamerel & """>")
 
-        If (strFrameStart.Count > 0) Then
+        If (strFrameStart.Length > 0) Then
             fio.WriteString("<div id='" & userid & "'>")
             fio.WriteString("    " & strFrameStart)
             ' This id must match the Inner rule written by ExportCSSObject.
@@ -232,7 +232,7 @@ Public Class OBJRSS
 
     Public Overrides Sub SetTabOptions(ByVal tab As Object)
         tab.Init(m_objectwrp, "RSS")
-        tab.Visible() = True
+        tab.Visible = True
     End Sub
 
     Public Overrides Sub CopyFrom(ByVal obj As KernelManageObject.CLMManageObject)
@@ -269,7 +269,7 @@ Public Class OBJRSS
 
     Public Overrides Sub SetTabPosition(ByVal tab As Object)
         tab.InitTP(m_objectwrp, False, False, False, False, False, False, False, False, True)
-        tab.Visible() = True
+        tab.Visible = True
     End Sub
 
 End Class
